@@ -86,10 +86,10 @@ Module Module1
         Dim x
 
         'Bestimmen, welche Sensoren angeschlossen sind
+        Array.Clear(Sensoren, 0, Sensoren.Length)
         If DeviceCount > 0 Then
-            ' Only entries 0..DeviceCount-1 are rewritten. Entries left from an earlier scan with
-            ' more devices keep their old data and Enabled = True. A count above 255 runs past the
-            ' end of Sensoren.
+            ' The entries of the last scan are cleared first, then entries 0..DeviceCount-1 are
+            ' rewritten. A count above 255 runs past the end of Sensoren.
             For x = 0 To DeviceCount - 1
                 DeviceTypeString = ""
                 DeviceType = CShort(ClewareGetType(USBObject, CShort(x)))

@@ -44,6 +44,15 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Sub Neu_einlesen_listet_ein_entferntes_Geraet_nicht_mehr()
+        Dim f = Starten("16 2001 4 21.5", "40 4001 3")
+        File.WriteAllLines(Datei, {"40 4001 3"})
+        f.Neu.PerformClick()
+        Assert.Equal({"USB Switch 4  Nr. 4001  Version 3"}, f.comboBox1.Items.Cast(Of String)())
+        Assert.Equal(1, Sensoren.Count(Function(s) s.Enabled))
+    End Sub
+
+    <Fact>
     Sub Temperatur_wird_gelesen_und_nach_vier_Fehlversuchen_ist_sie_minus_1()
         Dim f = Starten("16 2001 4 21.5", "40 4001 3")
         f.comboBox1.SelectedIndex = 0
