@@ -14,6 +14,7 @@ static int count, channels[MAX];
 
 static double reading(const char *s) { char *end; double v = strtod(s, &end); return end == s ? FAILED : v; }
 static int ok(short d) { return d >= 0 && d < count; }
+static int answers(short d) { return ok(d) && (dev[d].type != 32 || dev[d].started); }
 static int outputs(short d) { return dev[d].type == 8 ? 1 : dev[d].type == 40 ? 15 : 0; }
 static int mask(short d) { return dev[d].type == 48 ? 15 : outputs(d); }
 static int state(short d) { return dev[d].type == 48 ? dev[d].inputs : channels[d]; }
@@ -48,10 +49,10 @@ int FCWResetDevice(int obj, short d) { return ok(d); }
 int FCWRecover(int obj, short d) { return ok(d); }
 
 double FCWDGetTemperature(int obj, short d) {
-    return ok(d) && (dev[d].type != 32 || dev[d].started) ? dev[d].temp : FAILED;
+    return answers(d) ? dev[d].temp : FAILED;
 }
 double FCWDGetHumidity(int obj, short d) {
-    return ok(d) && (dev[d].type != 32 || dev[d].started) ? dev[d].hum : FAILED;
+    return answers(d) ? dev[d].hum : FAILED;
 }
 
 short FCWSetSwitch(int obj, short d, short id, short on) {
