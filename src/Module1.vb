@@ -193,9 +193,9 @@ read100:
         ClewareReset(USBObject, CShort(Sensor))
         warte(2)
         ReadTemp = ClewareTemp(USBObject, CShort(Sensor))
-        ' This line is only reached after four failed reads, so the result is always -1, and the
-        ' recover, reset and extra read act only on the device.
-        If readtemp_counter = 4 Then ReadTemp = -1
+        ' This line is only reached after four failed reads; if the read after the recovery fails
+        ' too, the result is -1.
+        If ReadTemp = -200 Then ReadTemp = -1
 
     End Function
 
@@ -219,9 +219,8 @@ read200:
 
         Sollwert = ClewareHumidity(USBObject, CShort(Sensor))
         ReadHumidity = Sollwert
-        ' This is only reached after four -200 results, so the fifth read is discarded and -1 is
-        ' returned.
-        If readtemp_counter = 4 Then ReadHumidity = -1
+        ' This is only reached after four -200 results; if the fifth read fails too, -1 is returned.
+        If Sollwert = -200 Then ReadHumidity = -1
 
     End Function
 
@@ -231,11 +230,12 @@ read200:
 
         ' Dividing by 3 makes the wait a third of the argument, so warte(2) waits about 0.67 s.
         ' DoEvents keeps handling form events during the wait, so handlers can run in the middle
-        ' of any caller.
+        ' of any caller. Timer counts the seconds since midnight, so the time passed is taken modulo
+        ' a day.
         warte1 = CDbl(zeit / 3)
         jetzt = Microsoft.VisualBasic.DateAndTime.Timer
 
-        Do Until Microsoft.VisualBasic.DateAndTime.Timer >= jetzt + warte1
+        Do Until (Microsoft.VisualBasic.DateAndTime.Timer - jetzt + 86400) Mod 86400 >= warte1
             System.Windows.Forms.Application.DoEvents()
         Loop
 

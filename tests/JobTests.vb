@@ -21,6 +21,9 @@ Public Class JobTests
         ClewareClose(USBObject)
         ClewareUnInit(USBObject)
         File.Delete(Datei)
+        File.Delete(Datei & ".tz")
+        Environment.SetEnvironmentVariable("TZ", Nothing)
+        TimeZoneInfo.ClearCachedData()
     End Sub
 
     <Fact>
@@ -62,6 +65,23 @@ Public Class JobTests
         f.comboBox1.SelectedIndex = 1
         f.Temperatur.PerformClick()
         Assert.Equal(-1.0, Sensoren(1).Value)
+        'eine Lesung, während der die Ortszeit Mitternacht überschreitet, endet wie jede andere
+        Ortszeit(23 * 60 + 59)
+        Dim lesung = Task.Run(Function() ReadTemp(1))
+        Threading.Thread.Sleep(1000)
+        Ortszeit(24 * 60 + 1)
+        Assert.True(lesung.Wait(10000))
+        Assert.Equal(-1.0, lesung.Result)
+    End Sub
+
+    'stellt die Ortszeit über eine Zeitzonendatei (TZif, ein Versatz in ganzen Minuten) auf die angegebene Minute des Tages
+    Private Sub Ortszeit(minute As Integer)
+        Dim versatz = ((minute - Int(Date.UtcNow.TimeOfDay.TotalMinutes)) Mod 1440 + 2160) Mod 1440 - 720
+        Dim zone = Text.Encoding.ASCII.GetBytes("TZif").Concat(New Byte(39) {}).Concat(BitConverter.GetBytes(CInt(versatz * 60)).Reverse()).Concat({0, 0, 88, 0}).ToArray()
+        zone(39) = 1 : zone(43) = 2
+        File.WriteAllBytes(Datei & ".tz", zone)
+        Environment.SetEnvironmentVariable("TZ", Datei & ".tz")
+        TimeZoneInfo.ClearCachedData()
     End Sub
 
     <Fact>
