@@ -64,19 +64,17 @@ Module Module1
 
         hauptform.ShowDialog()
 
-        Dim hjk
         ' Close comes before UnInit, while the library object still exists. End then stops the
         ' process.
-        hjk = ClewareClose(USBObject)
-        hjk = ClewareUnInit(USBObject)
+        ClewareClose(USBObject)
+        ClewareUnInit(USBObject)
         End
     End Sub
 
     Public Sub inzwischen_sensorenlesen()
 
-        Dim hjk
         ' Close and reopen so DeviceCount comes from a fresh open before the list is rebuilt.
-        hjk = ClewareClose(USBObject)
+        ClewareClose(USBObject)
         DeviceCount = CShort(ClewareOpen(USBObject))
         sensorenlesen()
 
