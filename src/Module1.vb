@@ -199,19 +199,19 @@ read100:
 
     Public Function ReadHumidity(ByRef Sensor As Integer) As Double
         Dim Sollwert As Double = 0
-        Dim readtemp_counter As Integer = 0
+        Dim readhumidity_counter As Integer = 0
 
 read200:
         Sollwert = ClewareHumidity(USBObject, CShort(Sensor))
 
         ' Unlike ReadTemp, humidity retries have no reset or wait between reads.
         If Sollwert = -200 Then
-            readtemp_counter += 1
-            If readtemp_counter < 4 Then GoTo read200
+            readhumidity_counter += 1
+            If readhumidity_counter < 4 Then GoTo read200
 
         Else
             ReadHumidity = Sollwert
-            If readtemp_counter = 4 Then ReadHumidity = -1
+            If readhumidity_counter = 4 Then ReadHumidity = -1
             Exit Function
         End If
 
